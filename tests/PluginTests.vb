@@ -58,6 +58,24 @@ Public Class PluginTests
         Assert.That(Run(MYPALLETEWD.Button1, "esc"), Does.Not.Contain("BlockReference"))
     End Sub
 
+    ' DN60 is only made as SP1: with SS1 chosen after it, the SP1 connector is still inserted.
+    <Test>
+    Public Sub SpojDn60AlwaysInsertsSp1Connector()
+        Choose(MYPALLETEWD.RadioButton6, "DN60")
+        MYPALLETEWD.RadioButton7.Checked = True
+        Assert.That(Run(MYPALLETEWD.Button1, "400,400", "500,400"), Does.Contain("BlockReference layer=0 name=SP1-060_L position=(400,400,0)"))
+    End Sub
+
+    ' In a cm drawing the length is read in cm and the labels are a tenth of their mm size.
+    <Test>
+    Public Sub OznakaCijeviInCmDrawing()
+        MYPALLETEWD.RadioButton5.Checked = True
+        Choose(MYPALLETEWD.RadioButton6, "DN75")
+        Dim output As String = Run(MYPALLETEWD.Button2, "0,0", "245.6,0")
+        Assert.That(output, Does.Contain("point=(122.8,3.75,0) align=TextCenter/TextBottom rotation=0 height=18 text=""L=2.46m"""))
+        Assert.That(output, Does.Contain("point=(122.8,-4.15,0) align=TextCenter/TextTop rotation=0 height=18 text=""DN75"""))
+    End Sub
+
     ' P4: the length goes above the run and the DN below it, readable whichever way the run was drawn.
     <TestCase("1000,0", "3456,0")>
     <TestCase("3456,0", "1000,0")>
@@ -76,10 +94,20 @@ Public Class PluginTests
         Choose(MYPALLETEWD.RadioButton7, "DN160")
         Run(MYPALLETEWD.Button1, "7000,0", "7000,10")
         Run(MYPALLETEWD.Button1, "8000,0", "8000,10")
-        PlacePipe("C1-090", "2450")
+        PlacePipe("C1-090", "2450", "mm", 9000)
         Dim output As String = Run(MYPALLETEWD.Button3, "0,-10000")
         Assert.That(Row(output, "SS1-160"), [Is].EqualTo({"SS1-160", "2", "Spoj SS1, DN160"}))
         Assert.That(Row(output, "C1-090"), [Is].EqualTo({"C1-090", "L=2.45 m", "Cijev C1, DN90"}))
+    End Sub
+
+    ' In a cm drawing a pipe's length tagged in cm is given in metres too, and the table is a tenth of its mm size.
+    <Test>
+    Public Sub SpecifikacijaInCmDrawing()
+        MYPALLETEWD.RadioButton5.Checked = True
+        PlacePipe("C1-110", "245", "cm", 9100)
+        Dim output As String = Run(MYPALLETEWD.Button3, "0,-20000")
+        Assert.That(Row(output, "C1-110"), [Is].EqualTo({"C1-110", "L=2.45 m", "Cijev C1, DN110"}))
+        Assert.That(output, Does.Contain("text=""C1-110""").And.Contain("height=18 text=""L=2.45 m"""))
     End Sub
 
     <Test>
@@ -101,11 +129,13 @@ Public Class PluginTests
     Public Sub OpisShowsConnectorDataOnlyWhileOn()
         Choose(MYPALLETEWD.RadioButton6, "DN50")
         Run(MYPALLETEWD.Button1, "5000,5000", "5000,6000")
+        PlacePipe("C1-125", "3000", "mm", 9200)
         MYPALLETEWD.Button4.PerformClick()
-        Dim ukljuceno As String = Run(MYPALLETEWD.Button2, "5000.5,5000", "esc")
+        Dim ukljuceno As String = Run(MYPALLETEWD.Button2, "5000.5,5000", "9200,0.5")
         MYPALLETEWD.Button5.PerformClick()
         Dim iskljuceno As String = Run(MYPALLETEWD.Button2, "5000.5,5000", "esc")
-        Assert.That(ukljuceno, Does.Contain("Šifra proizvoda: SP1-050" & vbLf & "Opis: Spoj SP1, DN50" & vbLf))
+        Assert.That(ukljuceno, Does.Contain("Šifra proizvoda: SP1-050" & vbLf & "Opis: Spoj SP1, DN50" & vbLf & vbLf))
+        Assert.That(ukljuceno, Does.Contain("Šifra proizvoda: C1-125" & vbLf & "Opis: Cijev C1-125" & vbLf & "Duljina: 3000mm" & vbLf))
         Assert.That(iskljuceno, Does.Not.Contain("Šifra proizvoda"))
     End Sub
 
@@ -139,13 +169,13 @@ Public Class PluginTests
         Return texts.Where(Function(m) m.Groups(1).Value = y).Select(Function(m) m.Groups(2).Value).ToArray()
     End Function
 
-    ''' <summary>A pipe as another tool tags it: a block reference whose XData carries a length (in mm).</summary>
-    Private Shared Sub PlacePipe(code As String, length As String)
+    ''' <summary>A pipe as another tool tags it: a block reference at (x, 0) whose XData carries a length.</summary>
+    Private Shared Sub PlacePipe(code As String, length As String, unit As String, x As Double)
         Dim db As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
         Using tr As Transaction = db.TransactionManager.StartTransaction()
-            Dim cijev As New BlockReference(New Point3d(9000, 0, 0), db.Insert(code, New Database(False, True), True))
-            cijev.XData = New ResultBuffer(New TypedValue(1001, "SILENTDB20"), New TypedValue(1000, code), New TypedValue(1000, "DN90"),
-                                           New TypedValue(1000, "Cijev C1, DN90"), New TypedValue(1000, "mm"), New TypedValue(1000, length))
+            Dim cijev As New BlockReference(New Point3d(x, 0, 0), db.Insert(code, New Database(False, True), True))
+            cijev.XData = New ResultBuffer(New TypedValue(1001, "SILENTDB20"), New TypedValue(1000, code), New TypedValue(1000, "DN"),
+                                           New TypedValue(1000, "Cijev " & code), New TypedValue(1000, unit), New TypedValue(1000, length))
             CType(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(cijev)
             tr.AddNewlyCreatedDBObject(cijev, True)
             tr.Commit()

@@ -63,7 +63,7 @@ Namespace Gssoft.Gscad.DatabaseServices
     End Class
 
     Public Structure TypedValue
-        Public ReadOnly Property TypeCode As Short
+        Friend ReadOnly TypeCode As Short
         Public ReadOnly Property Value As Object
 
         Public Sub New(typeCode As Integer, value As Object)

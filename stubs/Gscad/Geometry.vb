@@ -38,18 +38,18 @@ Namespace Gssoft.Gscad.Geometry
     End Structure
 
     Public Structure Vector2d
-        Public ReadOnly Property X As Double
-        Public ReadOnly Property Y As Double
+        Private ReadOnly x As Double
+        Private ReadOnly y As Double
 
-        Public Sub New(x As Double, y As Double)
-            Me.X = x
-            Me.Y = y
+        Friend Sub New(x As Double, y As Double)
+            Me.x = x
+            Me.y = y
         End Sub
 
         ''' <summary>Angle from the X axis, counterclockwise, in [0, 2pi).</summary>
         Public ReadOnly Property Angle As Double
             Get
-                Dim a As Double = Math.Atan2(Y, X)
+                Dim a As Double = Math.Atan2(y, x)
                 Return If(a < 0, a + 2 * Math.PI, a)
             End Get
         End Property
@@ -92,12 +92,11 @@ Namespace Gssoft.Gscad.Geometry
         End Function
     End Structure
 
+    ''' <summary>Only the distance within which two points are equal is used here.</summary>
     Public Structure Tolerance
-        Public ReadOnly Property EqualPoint As Double
-        Public ReadOnly Property EqualVector As Double
+        Friend ReadOnly EqualPoint As Double
 
         Public Sub New(equalVector As Double, equalPoint As Double)
-            Me.EqualVector = equalVector
             Me.EqualPoint = equalPoint
         End Sub
     End Structure
