@@ -151,9 +151,9 @@ Namespace Gssoft.Gscad.DatabaseServices
         Public Property Layer As String = "0"
         Public Property Visible As Boolean = True
 
-        ''' <summary>Puts the entity on the current layer of the database that holds it, else of the active drawing.</summary>
+        ''' <summary>Puts the entity on the current layer of the database that holds it (it is appended first).</summary>
         Public Sub SetDatabaseDefaults()
-            SetDatabaseDefaults(If(Id.Database, ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database))
+            SetDatabaseDefaults(Id.Database)
         End Sub
 
         Public Sub SetDatabaseDefaults(database As Database)

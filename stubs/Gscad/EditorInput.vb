@@ -230,8 +230,8 @@ Namespace Gssoft.Gscad.EditorInput
         End Sub
 
         Private Function ModelSpace() As IEnumerable(Of ObjectId)
-            Dim database = Document.Database
-            Return CType(database.CurrentSpaceId.GetObject(OpenMode.ForRead), BlockTableRecord).ToList()
+            ' The record's enumerator gives a copy of its ids, so handlers may add entities meanwhile.
+            Return CType(Document.Database.CurrentSpaceId.GetObject(OpenMode.ForRead), BlockTableRecord)
         End Function
     End Class
 
