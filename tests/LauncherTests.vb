@@ -22,20 +22,22 @@ Public Class LauncherTests
     End Sub
 
     ' L2: a start button saves its folder as Putanja, netloads the plug-in, whose SILENTDB20 opens the palette, and
-    ' the launcher ends once the palette is closed.
-    <Test>
-    Public Sub StartButtonLoadsPlugInAndRunsSilentdb20()
-        Dim child = RunChild(Bin, "Button8")
+    ' the launcher ends once the palette is closed; also from a folder whose path holds a space.
+    <TestCase(""), TestCase("Program Files")>
+    Public Sub StartButtonLoadsPlugInAndRunsSilentdb20(folderWithSpace As String)
+        Dim folder As String = If(folderWithSpace = "", Bin, CopyOfBin(folderWithSpace, ""))
+        Dim child = RunChild(folder, "Button8")
         Assert.That(child.code, [Is].EqualTo(0))
         Assert.That(child.output, Does.Contain(
-            "Command: (command ""netload"") " & Bin & "\SilentdB20_G.dll" & vbLf &
-            "Loaded " & Bin & "\SilentdB20_G.dll" & vbLf &
+            "Command: (command ""netload"") """ & folder & "\SilentdB20_G.dll""" & vbLf &
+            "Loaded " & folder & "\SilentdB20_G.dll" & vbLf &
             "Command: (command ""SILENTDB20"")" & vbLf &
             "Window: Silent dB20 cijevni sustav" & vbLf))
-        Assert.That(RunChild(Bin, "Putanja").output, [Is].EqualTo(Bin & "\" & vbLf))
+        Assert.That(RunChild(Bin, "Putanja").output, [Is].EqualTo(folder & "\" & vbLf))
     End Sub
 
-    ' L3: an attach button does the same through GetObject(, ProgId), here with the plain netload form.
+    ' L3: an attach button does the same through GetObject(, ProgId), here with the plain netload form; the
+    ' GstarCAD one finds its plug-in from a folder whose path holds a space.
     <Test>
     Public Sub AttachButtonSendsNetloadThenSilentdb20()
         Dim child = RunChild(Bin, "Button11")
@@ -43,6 +45,9 @@ Public Class LauncherTests
         Assert.That(child.output, Does.Contain("Command: netload """ & Bin & "\SilentdB20_P.dll""" & vbLf))
         Assert.That(child.output, Does.EndWith("Command: SILENTDB20" & vbLf & "Unknown command: SILENTDB20" & vbLf))
         Assert.That(RunChild(Bin, "Putanja").output, [Is].EqualTo(Bin & "\" & vbLf))
+        Dim folder As String = CopyOfBin("Program Files (x86)", "")
+        Assert.That(RunChild(folder, "Button9").output, Does.EndWith("Loaded " & folder & "\SilentdB20_G.dll" & vbLf &
+            "Command: (command ""SILENTDB20"")" & vbLf & "Window: Silent dB20 cijevni sustav" & vbLf))
     End Sub
 
     ' L4: Button1 ends the program.
@@ -56,15 +61,21 @@ Public Class LauncherTests
     ' With no CAD to be found (the stand-ins are not beside the launcher), a button warns and the launcher stays.
     <Test>
     Public Sub StartButtonWithNoCadShowsWarning()
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "SilentdB20-bez-CAD")
-        Directory.CreateDirectory(folder)
-        For Each file In Directory.GetFiles(Bin).Where(Function(f) Path.GetFileName(f) <> "CadStandIns.dll")
-            IO.File.Copy(file, Path.Combine(folder, Path.GetFileName(file)), True)
-        Next
-        Dim child = RunChild(folder, "Button2")
+        Dim child = RunChild(CopyOfBin("SilentdB20-bez-CAD", "CadStandIns.dll"), "Button2")
         Assert.That(child.code, [Is].EqualTo(3))
         Assert.That(child.output, [Is].EqualTo("Window: Silent dB20 cijevni sustav - Upozorenje" & vbLf))
     End Sub
+
+    ''' <summary>A copy of bin/ (its files and catalogue folders, but the one left out) in a folder of the temporary folder.</summary>
+    Private Shared Function CopyOfBin(name As String, leftOut As String) As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), name, "SilentdB20")
+        For Each file In Directory.GetFiles(Bin, "*", SearchOption.AllDirectories).Where(Function(f) Path.GetFileName(f) <> leftOut)
+            Dim copy As String = Path.Combine(folder, file.Substring(Bin.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(copy))
+            IO.File.Copy(file, copy, True)
+        Next
+        Return folder
+    End Function
 
     ''' <summary>Runs the child program (Child.vb) of the given folder with no console input.</summary>
     Private Shared Function RunChild(folder As String, argument As String) As (code As Integer, output As String)

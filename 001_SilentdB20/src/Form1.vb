@@ -44,9 +44,10 @@ Public Class Form1
             ' brought on screen for the user.
             AcadApp.Visible = True
             ' Queues an AutoLISP (command ...) expression, with Chr(34) as the quote character.
-            ' For folder C:\Tools\ the text is (command "netload") C:\Tools\SilentdB20_A.dll
-            ' followed by a carriage return, which submits it like pressing Enter.
-            Autocad3d.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & putanja & vbCr)
+            ' For folder C:\Tools\ the text is (command "netload") "C:\Tools\SilentdB20_A.dll"
+            ' followed by a carriage return, which submits it like pressing Enter. The quotes keep
+            ' a path with a space whole, as a space at the prompt would end it.
+            Autocad3d.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & Chr(34) & putanja & Chr(34) & vbCr)
             ' Must be queued after the netload line, because SILENTDB20 is expected to come from
             ' the assembly just loaded. After both lines are sent, End stops this launcher at once
             ' while the CAD process keeps running on its own.
@@ -127,7 +128,7 @@ Public Class Form1
             ' Repeated here so the attach path matches the start path; on a window that is already
             ' visible it changes nothing.
             AcadApp.Visible = True
-            Autocad3d.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & putanja & vbCr)
+            Autocad3d.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & Chr(34) & putanja & Chr(34) & vbCr)
             Autocad3d.SendCommand("(command " & Chr(34) & "SILENTDB20" & Chr(34) & ")" & vbCr)
             End
         Catch ex As Exception
@@ -152,7 +153,7 @@ Public Class Form1
             Dim bricsapp As Object = CreateObject("BricscadApp.AcadApplication")
             Bricscad = bricsapp.ActiveDocument
             bricsapp.Visible = True
-            Bricscad.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & putanja & vbCr)
+            Bricscad.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & Chr(34) & putanja & Chr(34) & vbCr)
             Bricscad.SendCommand("(command " & Chr(34) & "SILENTDB20" & Chr(34) & ")" & vbCr)
             End
         Catch ex As Exception
@@ -177,7 +178,7 @@ Public Class Form1
             Dim bricsapp As Object = GetObject(, "BricscadApp.AcadApplication")
             Bricscad = bricsapp.ActiveDocument
             bricsapp.Visible = True
-            Bricscad.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & putanja & vbCr)
+            Bricscad.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & Chr(34) & putanja & Chr(34) & vbCr)
             Bricscad.SendCommand("(command " & Chr(34) & "SILENTDB20" & Chr(34) & ")" & vbCr)
             End
         Catch ex As Exception
@@ -202,7 +203,7 @@ Public Class Form1
             Dim zwapp As Object = CreateObject("ZwCAD.Application")
             ZWcad = zwapp.ActiveDocument
             zwapp.Visible = True
-            ZWcad.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & putanja & vbCr)
+            ZWcad.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & Chr(34) & putanja & Chr(34) & vbCr)
             ZWcad.SendCommand("(command " & Chr(34) & "SILENTDB20" & Chr(34) & ")" & vbCr)
             End
         Catch ex As Exception
@@ -226,7 +227,7 @@ Public Class Form1
             Dim zwapp As Object = GetObject(, "ZwCAD.Application")
             ZWcad = zwapp.ActiveDocument
             zwapp.Visible = True
-            ZWcad.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & putanja & vbCr)
+            ZWcad.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & Chr(34) & putanja & Chr(34) & vbCr)
             ZWcad.SendCommand("(command " & Chr(34) & "SILENTDB20" & Chr(34) & ")" & vbCr)
             End
         Catch ex As Exception
@@ -251,7 +252,7 @@ Public Class Form1
             Dim Gapp As Object = CreateObject("gcad.application")
             G_Cad = Gapp.ActiveDocument
             Gapp.Visible = True
-            G_Cad.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & putanja & vbCr)
+            G_Cad.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & Chr(34) & putanja & Chr(34) & vbCr)
             G_Cad.SendCommand("(command " & Chr(34) & "SILENTDB20" & Chr(34) & ")" & vbCr)
             End
         Catch ex As Exception
@@ -275,7 +276,7 @@ Public Class Form1
             Dim Gapp As Object = GetObject(, "gcad.application")
             G_Cad = Gapp.ActiveDocument
             Gapp.Visible = True
-            G_Cad.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & putanja & vbCr)
+            G_Cad.SendCommand("(command " & Chr(34) & "netload" & Chr(34) & ") " & Chr(34) & putanja & Chr(34) & vbCr)
             G_Cad.SendCommand("(command " & Chr(34) & "SILENTDB20" & Chr(34) & ")" & vbCr)
             End
         Catch ex As Exception
@@ -300,7 +301,7 @@ Public Class Form1
             Dim Papp As Object = CreateObject("Icad.Application")
             Procad = Papp.ActiveDocument
             Papp.Visible = True
-            ' The path is wrapped in Chr(34) quotes here. For C:\Tools\ the text is netload
+            ' The path is wrapped in Chr(34) quotes here too. For C:\Tools\ the text is netload
             ' "C:\Tools\SilentdB20_P.dll" plus a carriage return, then SILENTDB20 plus a carriage
             ' return.
             Procad.SendCommand("netload " & Chr(34) & putanja & Chr(34) & vbCr)

@@ -1,7 +1,7 @@
 ' Stand-ins for the five CAD programs that the launcher names (CAD systems, not rebuilt): one class for each
 ' ProgId, with the members that the launcher uses. SendCommand prints what it received and carries it out:
-' both netload forms load the assembly and register its CommandMethod commands, a registered command runs,
-' anything else is reported as unknown.
+' both netload forms load the assembly and register its CommandMethod commands (a file name not in quotes
+' ends at a space), a registered command runs, anything else is reported as unknown.
 Imports System.IO
 Imports System.Reflection
 Imports System.Runtime.InteropServices
@@ -44,10 +44,12 @@ Public Class CadDocument
     Public Sub SendCommand(text As String)
         Dim line As String = text.Trim()
         Console.WriteLine("Command: " & line)
-        Dim netload As Match = Regex.Match(line, "^\(command ""netload""\) (.+)$|^netload ""(.+)""$", RegexOptions.IgnoreCase)
+        ' As at a CAD's prompt, a space ends a file name that is not in quotes; what follows is the next input.
+        Dim netload As Match = Regex.Match(line, "^(?:\(command ""netload""\)|netload) (?:""(?<path>[^""]+)""|(?<path>\S+))(?<rest>.*)$", RegexOptions.IgnoreCase)
         Dim command As Match = Regex.Match(line, "^\(command ""(\S+)""\)$|^(\S+)$")
         If netload.Success Then
-            Load(netload.Groups(1).Value & netload.Groups(2).Value)
+            Load(netload.Groups("path").Value)
+            If netload.Groups("rest").Value.Trim() <> "" Then Console.WriteLine("Unknown command: " & netload.Groups("rest").Value.Trim())
         ElseIf command.Success AndAlso commands.ContainsKey(command.Groups(1).Value & command.Groups(2).Value) Then
             Run(commands(command.Groups(1).Value & command.Groups(2).Value))
         Else
