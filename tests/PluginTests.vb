@@ -76,15 +76,20 @@ Public Class PluginTests
         Assert.That(output, Does.Contain("point=(122.8,-4.15,0) align=TextCenter/TextTop rotation=0 height=18 text=""DN75"""))
     End Sub
 
-    ' P4: the length goes above the run and the DN below it, readable whichever way the run was drawn.
+    ' P4: the length goes above the run and the DN below it, readable whichever way the run was drawn; the current
+    ' layer, locked and off before, is usable after.
     <TestCase("1000,0", "3456,0")>
     <TestCase("3456,0", "1000,0")>
     Public Sub OznakaCijeviLabelsLengthAndDnOnEitherSide(start As String, [end] As String)
         MYPALLETEWD.RadioButton4.Checked = True
         Choose(MYPALLETEWD.RadioButton6, "DN75")
+        Dim sloj = CType(Core.Application.DocumentManager.MdiActiveDocument.Database.Clayer.GetObject(OpenMode.ForRead), LayerTableRecord)
+        sloj.IsLocked = True
+        sloj.IsOff = True
         Dim output As String = Run(MYPALLETEWD.Button2, start, [end])
         Assert.That(output, Does.Contain("DBText layer=0 point=(2228,37.5,0) align=TextCenter/TextBottom rotation=0 height=180 text=""L=2.46m"""))
         Assert.That(output, Does.Contain("DBText layer=0 point=(2228,-41.5,0) align=TextCenter/TextTop rotation=0 height=180 text=""DN75"""))
+        Assert.That(sloj.IsLocked OrElse sloj.IsOff, [Is].False)
     End Sub
 
     ' P5: the table lists placed connectors by code and count, and tagged pipes by their length in metres.

@@ -111,6 +111,7 @@ Module Module1
                     r.IsHidden = False
                     r.IsLocked = False
                     r.IsOff = False
+                    tt.Commit()
                     Return True
                 End If
             Next
@@ -165,7 +166,7 @@ Module Module1
         Dim koordinatni_sustav As Object = Gssoft.Gscad.ApplicationServices.Core.Application.GetSystemVariable("INSUNITS")
         ' INSUNITS is forced to 4 (millimetres) while the DWG is brought in. The original value
         ' saved in koordinatni_sustav is written back after the transaction, so the user's setting
-        ' survives a completed insert.
+        ' survives the insert, also one that fails once the drawing is to be read.
         Gssoft.Gscad.ApplicationServices.Core.Application.SetSystemVariable("INSUNITS", 4)
 
         'dohvat trenutnog dokumenta
@@ -264,6 +265,7 @@ Module Module1
 
         ' A side database with no document holds the DWG read from disk. It is disposed at the end
         ' of the outer Using, after Insert has taken its content into the active drawing.
+        Try
         Using db As Gssoft.Gscad.DatabaseServices.Database = New Gssoft.Gscad.DatabaseServices.Database(False, True)
 
             db.ReadDwgFile(sifra_l, System.IO.FileShare.Read, True, Nothing)
@@ -407,8 +409,10 @@ Module Module1
 
         End Using
 
+        Finally
         ' Puts back the INSUNITS value that was saved before the insert.
         Gssoft.Gscad.ApplicationServices.Core.Application.SetSystemVariable("INSUNITS", koordinatni_sustav)
+        End Try
 
 
     End Sub
@@ -503,8 +507,6 @@ Module Module1
                 btr.AppendEntity(ubaceni_blok_ispis_text)
                 tr.AddNewlyCreatedDBObject(ubaceni_blok_ispis_text, True)
 
-                tr.Commit()
-                tr.Dispose()
             Else
 
                 ' Flipped case: with the text turned by π, the right-hand side (kut − π/2) shows

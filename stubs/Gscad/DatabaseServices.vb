@@ -137,6 +137,22 @@ Namespace Gssoft.Gscad.DatabaseServices
         Public Sub UpgradeOpen()
         End Sub
 
+        ''' <summary>A copy of this object's state, which Restore puts back.</summary>
+        Friend Function Snapshot() As DBObject
+            Return CType(MemberwiseClone(), DBObject)
+        End Function
+
+        Friend Sub Restore(state As DBObject)
+            Dim kind As Type = [GetType]()
+            Do While kind IsNot GetType(Object)
+                For Each field In kind.GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or
+                                                 Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                    field.SetValue(Me, field.GetValue(state))
+                Next
+                kind = kind.BaseType
+            Loop
+        End Sub
+
         Friend Function XDataText() As String
             Return String.Join("|", groups.SelectMany(Function(g) g).Select(Function(tv) Convert.ToString(tv.Value, CultureInfo.InvariantCulture)))
         End Function
@@ -357,22 +373,31 @@ Namespace Gssoft.Gscad.DatabaseServices
 
         Private ReadOnly manager As TransactionManager
         Private ReadOnly added As New List(Of DBObject)
+        ' Each object opened for write, with its state at that moment.
+        Private ReadOnly opened As New Dictionary(Of DBObject, DBObject)
         Private ended As Boolean
+        Private disposed As Boolean
 
         Friend Sub New(manager As TransactionManager)
             Me.manager = manager
         End Sub
 
         Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
-            Return id.GetObject(mode)
+            Dim obj As DBObject = id.GetObject(mode)
+            If mode = OpenMode.ForWrite AndAlso Not opened.ContainsKey(obj) Then opened(obj) = obj.Snapshot()
+            Return obj
         End Function
 
         Public Sub AddNewlyCreatedDBObject(obj As DBObject, add As Boolean)
             If add Then added.Add(obj)
         End Sub
 
-        ''' <summary>Keeps what was added and prints each added entity; a second call does nothing.</summary>
+        ''' <summary>
+        ''' Keeps what was added and changed and prints each added entity; a second call does nothing, and a call
+        ''' after Dispose throws, as on a disposed object.
+        ''' </summary>
         Public Sub Commit()
+            If disposed Then Throw New ObjectDisposedException("Transaction")
             If ended Then Return
             ended = True
             manager.Open.Remove(Me)
@@ -381,13 +406,17 @@ Namespace Gssoft.Gscad.DatabaseServices
             Next
         End Sub
 
-        ''' <summary>Without a Commit, takes what was added out of the database again.</summary>
+        ''' <summary>Without a Commit, takes what was added out of the database again and undoes the changes.</summary>
         Public Sub Dispose() Implements IDisposable.Dispose
+            disposed = True
             If ended Then Return
             ended = True
             manager.Open.Remove(Me)
             For Each obj In added
                 obj.Id.Database.Remove(obj)
+            Next
+            For Each pair In opened
+                pair.Key.Restore(pair.Value)
             Next
         End Sub
     End Class
