@@ -49,7 +49,8 @@ Public Class CadDocument
         Dim command As Match = Regex.Match(line, "^\(command ""(\S+)""\)$|^(\S+)$")
         If netload.Success Then
             Load(netload.Groups("path").Value)
-            If netload.Groups("rest").Value.Trim() <> "" Then Console.WriteLine("Unknown command: " & netload.Groups("rest").Value.Trim())
+            Dim rest As String = netload.Groups("rest").Value.Trim()
+            If rest <> "" Then Console.WriteLine("Unknown command: " & rest)
         ElseIf command.Success AndAlso commands.ContainsKey(command.Groups(1).Value & command.Groups(2).Value) Then
             Run(commands(command.Groups(1).Value & command.Groups(2).Value))
         Else
