@@ -105,12 +105,6 @@ Namespace Gssoft.Gscad.DatabaseServices
         ' XData groups by application name; each group starts with its 1001 value.
         Private ReadOnly groups As New List(Of List(Of TypedValue))
 
-        Public ReadOnly Property Handle As Long
-            Get
-                Return Id.Number
-            End Get
-        End Property
-
         Public Property XData As ResultBuffer
             Get
                 If groups.Count = 0 Then Return Nothing

@@ -46,7 +46,6 @@ Namespace XDataToolTip
                                 Dim acEntity As DBObject = AcadTrans.GetObject(acObjID, OpenMode.ForRead)
                                 If acEntity IsNot Nothing Then
                                     Dim e1 As Entity = CType(acEntity, Entity)
-                                    Dim handle As String = $"{e1.Handle}"
 
                                     ' The type test is exact, so classes derived from
                                     ' BlockReference are rejected. The first rejected object ends
@@ -61,7 +60,7 @@ Namespace XDataToolTip
                                     ' 0 holds the application name, 1 the product code, 3 the
                                     ' description, and 5 and 4 the length text; index 2 is not
                                     ' read.
-                                    Dim rb As ResultBuffer = acEntity.[GetXDataForApplication]("SILENTDB20")
+                                    Dim rb As ResultBuffer = acEntity.GetXDataForApplication("SILENTDB20")
                                     Dim array As TypedValue() = rb.AsArray()
                                     rb.Dispose()
                                     If CStr(array(0).Value) = "SILENTDB20" Then
@@ -87,7 +86,7 @@ Namespace XDataToolTip
                 End If
             Catch ex As Exception
             End Try
-            e.AppendToolTipText(If(tmp <> "", tmp, ""))
+            e.AppendToolTipText(tmp)
             ' Releases the lock, then turns undo back on, in reverse order of the setup at the
             ' start.
             docLock.Dispose()
