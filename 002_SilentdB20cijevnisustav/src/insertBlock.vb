@@ -38,9 +38,7 @@ Public Class insertBlock
             identifikator = 0
             Return SamplerStatus.Cancel
         Else
-            Dim acPoint3D As Point3d
-            acPoint3D = Nothing
-            acPoint3D = dres.Value
+            Dim acPoint3D As Point3d = dres.Value
             ins_TOCKA = acPoint3D
             ' A point within 0.01 of the block's current position returns NoChange, so small steps
             ' don't move the block.
@@ -50,7 +48,6 @@ Public Class insertBlock
                 ' ins_TOCKA keeps the latest point even on NoChange, while lastmousePosition,
                 ' which Update copies to the block, changes only here.
                 lastmousePosition = acPoint3D
-                ins_TOCKA = acPoint3D
                 identifikator = 1
                 Return SamplerStatus.OK
             End If

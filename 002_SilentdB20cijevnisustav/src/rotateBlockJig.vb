@@ -62,8 +62,7 @@ Public Class rotateBlockJig
             identifikator1 = 0
             Return SamplerStatus.Cancel
         End If
-        Dim newmousePosition As New Point3d
-        newmousePosition = acPntRes.Value
+        Dim newmousePosition As Point3d = acPntRes.Value
         ' A cursor within 0.05 of the insertion point is ignored, so Update never takes an angle
         ' from a near-zero vector.
         If newmousePosition.IsEqualTo(Me.currentPosition, New Tolerance(0.05, 0.05)) Then
@@ -73,17 +72,17 @@ Public Class rotateBlockJig
             identifikator1 = 1
             Return SamplerStatus.OK
         End If
-    End Function '1. Sampler
+    End Function
 
     Protected Overrides Function Update() As Boolean
-        Dim lastmousePosition2d As New Point2d(Me.currentPosition.X, Me.currentPosition.Y)
+        Dim currentPosition2d As New Point2d(Me.currentPosition.X, Me.currentPosition.Y)
         Dim newmousePosition2d As New Point2d(lastmousePosition.X, lastmousePosition.Y)
         ins_TOCKA1 = New Point3d(newmousePosition2d.X, newmousePosition2d.Y, 0)
 
 
         ' The angle is in radians, counterclockwise from the X axis. For example, a cursor 1 unit
         ' right of and 1 unit above the insertion point gives π/4. Z values are dropped.
-        Me.jiggedBlockReference.Rotation = lastmousePosition2d.GetVectorTo(newmousePosition2d).Angle
+        Me.jiggedBlockReference.Rotation = currentPosition2d.GetVectorTo(newmousePosition2d).Angle
         Return True
     End Function
 #End Region
