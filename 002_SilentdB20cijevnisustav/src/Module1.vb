@@ -94,14 +94,13 @@ Module Module1
     Function lejer() As String
 
 
-        Dim lm As Gssoft.Gscad.ApplicationServices.Document = Gssoft.Gscad.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        Dim localCopy As Gssoft.Gscad.DatabaseServices.Database = lm.Database
+        Dim dokument As Gssoft.Gscad.ApplicationServices.Document = Gssoft.Gscad.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Dim db As Gssoft.Gscad.DatabaseServices.Database = dokument.Database
 
-        ' Held as Object, so the comparison with each ObjectId below is resolved by late binding.
-        Dim lejeri As Object = localCopy.Clayer
+        Dim lejeri As Gssoft.Gscad.DatabaseServices.ObjectId = db.Clayer
 
-        Using tt As Gssoft.Gscad.DatabaseServices.Transaction = localCopy.TransactionManager.StartTransaction
-            Dim lt As Gssoft.Gscad.DatabaseServices.LayerTable = tt.GetObject(localCopy.LayerTableId, Gssoft.Gscad.DatabaseServices.OpenMode.ForRead)
+        Using tt As Gssoft.Gscad.DatabaseServices.Transaction = db.TransactionManager.StartTransaction
+            Dim lt As Gssoft.Gscad.DatabaseServices.LayerTable = tt.GetObject(db.LayerTableId, Gssoft.Gscad.DatabaseServices.OpenMode.ForRead)
             For Each id As Gssoft.Gscad.DatabaseServices.ObjectId In lt
                 Dim r As Gssoft.Gscad.DatabaseServices.LayerTableRecord = tt.GetObject(id, Gssoft.Gscad.DatabaseServices.OpenMode.ForWrite)
                 ' Only the current layer can match, so at most one record is changed and the scan
@@ -426,8 +425,8 @@ Module Module1
     Sub ispis_teksta(ByVal distanca As Double, ByVal pozicija As Point3d, ByVal kut As Double)
 
 
-        Dim ed As Gssoft.Gscad.ApplicationServices.Document = Gssoft.Gscad.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        Dim db As Gssoft.Gscad.DatabaseServices.Database = ed.Database
+        Dim dokument As Gssoft.Gscad.ApplicationServices.Document = Gssoft.Gscad.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Dim db As Gssoft.Gscad.DatabaseServices.Database = dokument.Database
 
 
         Using tr As Gssoft.Gscad.DatabaseServices.Transaction = db.TransactionManager.StartTransaction()
@@ -577,8 +576,8 @@ Module Module1
     ''' whether the layer was created or already existed.
     ''' </summary>
     Function kreiraj_lejer(ByVal ime_l As String, ByVal BOJA_IME_L As Integer)
-        Dim ed As Gssoft.Gscad.ApplicationServices.Document = Gssoft.Gscad.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        Dim db As Gssoft.Gscad.DatabaseServices.Database = ed.Database
+        Dim dokument As Gssoft.Gscad.ApplicationServices.Document = Gssoft.Gscad.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Dim db As Gssoft.Gscad.DatabaseServices.Database = dokument.Database
 
         Using tr As Gssoft.Gscad.DatabaseServices.Transaction = db.TransactionManager.StartTransaction()
             Dim lt As Gssoft.Gscad.DatabaseServices.LayerTable = tr.GetObject(db.LayerTableId, Gssoft.Gscad.DatabaseServices.OpenMode.ForRead)
@@ -611,8 +610,8 @@ Module Module1
     ''' </summary>
     Function provjera_SP_lejera(ByVal ime_l As String)
 
-        Dim ed As Gssoft.Gscad.ApplicationServices.Document = Gssoft.Gscad.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        Dim db As Gssoft.Gscad.DatabaseServices.Database = ed.Database
+        Dim dokument As Gssoft.Gscad.ApplicationServices.Document = Gssoft.Gscad.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Dim db As Gssoft.Gscad.DatabaseServices.Database = dokument.Database
 
 
         Using tr As Gssoft.Gscad.DatabaseServices.Transaction = db.TransactionManager.StartTransaction
@@ -762,15 +761,15 @@ Module Module1
         Next
 
 
-        Dim ed As Gssoft.Gscad.ApplicationServices.Document = Gssoft.Gscad.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        Dim db As Gssoft.Gscad.DatabaseServices.Database = ed.Database
+        Dim dokument As Gssoft.Gscad.ApplicationServices.Document = Gssoft.Gscad.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Dim db As Gssoft.Gscad.DatabaseServices.Database = dokument.Database
         ' The filter keeps only objects that carry XData under the application name SILENTDB20.
         Dim values() As Gssoft.Gscad.DatabaseServices.TypedValue = New Gssoft.Gscad.DatabaseServices.TypedValue(0) {}
         values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1001, "SILENTDB20"), 0)
         Dim filter As Gssoft.Gscad.EditorInput.SelectionFilter = New Gssoft.Gscad.EditorInput.SelectionFilter(values)
 
 
-        Dim res As Gssoft.Gscad.EditorInput.PromptSelectionResult = ed.Editor.GetSelection(filter)
+        Dim res As Gssoft.Gscad.EditorInput.PromptSelectionResult = dokument.Editor.GetSelection(filter)
         ' A cancelled or empty selection leaves the drawing untouched, and the catalogue loaded
         ' above is discarded.
         If res.Status <> Gssoft.Gscad.EditorInput.PromptStatus.OK Then
@@ -924,7 +923,7 @@ Module Module1
             Dim pp As Gssoft.Gscad.EditorInput.PromptPointOptions = New Gssoft.Gscad.EditorInput.PromptPointOptions("")
             pp.Message = vbLf & "Oznacite gornju lijevu tocku tablice (ili pritisnite ESC za izlaz): "
 
-            Dim treba_li_ovo As Gssoft.Gscad.EditorInput.PromptPointResult = ed.Editor.GetPoint(pp)
+            Dim treba_li_ovo As Gssoft.Gscad.EditorInput.PromptPointResult = dokument.Editor.GetPoint(pp)
 
             Dim pointResult As Point3d = treba_li_ovo.Value
             ' Z is dropped so the whole table lies in the XY plane at elevation 0.
