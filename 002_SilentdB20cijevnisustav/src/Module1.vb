@@ -453,7 +453,7 @@ Module Module1
                 ' The length text sits on the left of the run direction (kut + π/2), half the pipe
                 ' width times skala away from the centre line. It is bottom-aligned, so it grows
                 ' away from the pipe.
-                txtPt1 = PolarPoint(pozicija, 1.57079633 + kut, (Sirina_cijevi / 2) * skala)
+                txtPt1 = PolarPoint(pozicija, Math.PI / 2 + kut, (Sirina_cijevi / 2) * skala)
 
                 Dim distanca_ispis_text As DBText = New DBText()
                 distanca_ispis_text.SetDatabaseDefaults(db)
@@ -490,7 +490,7 @@ Module Module1
 
                 ' The DN text goes on the right-hand side (kut − π/2) and is top-aligned. Beyond
                 ' half the pipe width it leaves an extra gap of 4 × skala × NumericUpDown1.
-                txtPt2 = PolarPoint(pozicija, -1.57079633 + kut, ((Sirina_cijevi / 2) * skala) + ((4 * skala) * Convert.ToDouble(MYPALLETEWD.NumericUpDown1.Value)))
+                txtPt2 = PolarPoint(pozicija, -Math.PI / 2 + kut, ((Sirina_cijevi / 2) * skala) + ((4 * skala) * Convert.ToDouble(MYPALLETEWD.NumericUpDown1.Value)))
 
                 Dim ubaceni_blok_ispis_text As DBText = New DBText()
                 ubaceni_blok_ispis_text.SetDatabaseDefaults(db)
@@ -510,20 +510,18 @@ Module Module1
 
                 ' Flipped case: with the text turned by π, the right-hand side (kut − π/2) shows
                 ' above the run, so the length goes there, bottom-aligned. The DN text goes to the
-                ' left-hand side, top-aligned. The variable names are swapped compared with the
-                ' first branch: ubaceni_blok_ispis_text holds the length and distanca_ispis_text
-                ' holds the DN.
-                txtPt1 = PolarPoint(pozicija, -1.57079633 + kut, (Sirina_cijevi / 2) * skala)
+                ' left-hand side, top-aligned.
+                txtPt1 = PolarPoint(pozicija, -Math.PI / 2 + kut, (Sirina_cijevi / 2) * skala)
 
 
-                Dim ubaceni_blok_ispis_text As DBText = New DBText()
-                ubaceni_blok_ispis_text.SetDatabaseDefaults(db)
-                ubaceni_blok_ispis_text.AlignmentPoint = txtPt1
-                ubaceni_blok_ispis_text.HorizontalMode = TextHorizontalMode.TextCenter
-                ubaceni_blok_ispis_text.VerticalMode = TextVerticalMode.TextBottom
-                ubaceni_blok_ispis_text.Rotation = kut - 3.14159265
-                ubaceni_blok_ispis_text.Height = 180 * skala * Convert.ToDouble(MYPALLETEWD.NumericUpDown1.Value)
-                ubaceni_blok_ispis_text.WidthFactor = 0.8
+                Dim distanca_ispis_text As DBText = New DBText()
+                distanca_ispis_text.SetDatabaseDefaults(db)
+                distanca_ispis_text.AlignmentPoint = txtPt1
+                distanca_ispis_text.HorizontalMode = TextHorizontalMode.TextCenter
+                distanca_ispis_text.VerticalMode = TextVerticalMode.TextBottom
+                distanca_ispis_text.Rotation = kut - Math.PI
+                distanca_ispis_text.Height = 180 * skala * Convert.ToDouble(MYPALLETEWD.NumericUpDown1.Value)
+                distanca_ispis_text.WidthFactor = 0.8
 
 
                 Dim brojka As Decimal = Math.Round(distanca / 1000, 2)
@@ -540,24 +538,24 @@ Module Module1
 
                 End If
 
-                ubaceni_blok_ispis_text.TextString = "L=" & brojka.ToString & "m"
-                btr.AppendEntity(ubaceni_blok_ispis_text)
-                tr.AddNewlyCreatedDBObject(ubaceni_blok_ispis_text, True)
-
-                txtPt2 = PolarPoint(pozicija, 1.57079633 + kut, ((Sirina_cijevi / 2) * skala) + ((4 * skala) * Convert.ToDouble(MYPALLETEWD.NumericUpDown1.Value)))
-
-                Dim distanca_ispis_text As DBText = New DBText()
-                distanca_ispis_text.SetDatabaseDefaults(db)
-                distanca_ispis_text.AlignmentPoint = txtPt2
-                distanca_ispis_text.HorizontalMode = TextHorizontalMode.TextCenter
-                distanca_ispis_text.VerticalMode = TextVerticalMode.TextTop
-                distanca_ispis_text.Rotation = kut - 3.14159265
-                distanca_ispis_text.Height = 180 * skala * Convert.ToDouble(MYPALLETEWD.NumericUpDown1.Value)
-                distanca_ispis_text.WidthFactor = 0.8
-                distanca_ispis_text.TextString = ubaceni_blok
-
+                distanca_ispis_text.TextString = "L=" & brojka.ToString & "m"
                 btr.AppendEntity(distanca_ispis_text)
                 tr.AddNewlyCreatedDBObject(distanca_ispis_text, True)
+
+                txtPt2 = PolarPoint(pozicija, Math.PI / 2 + kut, ((Sirina_cijevi / 2) * skala) + ((4 * skala) * Convert.ToDouble(MYPALLETEWD.NumericUpDown1.Value)))
+
+                Dim ubaceni_blok_ispis_text As DBText = New DBText()
+                ubaceni_blok_ispis_text.SetDatabaseDefaults(db)
+                ubaceni_blok_ispis_text.AlignmentPoint = txtPt2
+                ubaceni_blok_ispis_text.HorizontalMode = TextHorizontalMode.TextCenter
+                ubaceni_blok_ispis_text.VerticalMode = TextVerticalMode.TextTop
+                ubaceni_blok_ispis_text.Rotation = kut - Math.PI
+                ubaceni_blok_ispis_text.Height = 180 * skala * Convert.ToDouble(MYPALLETEWD.NumericUpDown1.Value)
+                ubaceni_blok_ispis_text.WidthFactor = 0.8
+                ubaceni_blok_ispis_text.TextString = ubaceni_blok
+
+                btr.AppendEntity(ubaceni_blok_ispis_text)
+                tr.AddNewlyCreatedDBObject(ubaceni_blok_ispis_text, True)
             End If
 
             tr.Commit()
