@@ -777,10 +777,9 @@ Module Module1
             Dim ss As Gssoft.Gscad.EditorInput.SelectionSet = res.Value
             Dim bt As Gssoft.Gscad.DatabaseServices.BlockTable = tr.GetObject(db.BlockTableId, Gssoft.Gscad.DatabaseServices.OpenMode.ForRead)
             Dim btr As Gssoft.Gscad.DatabaseServices.BlockTableRecord = tr.GetObject(bt(Gssoft.Gscad.DatabaseServices.BlockTableRecord.ModelSpace), Gssoft.Gscad.DatabaseServices.OpenMode.ForWrite)
-            Dim ids As Gssoft.Gscad.DatabaseServices.ObjectIdCollection = New Gssoft.Gscad.DatabaseServices.ObjectIdCollection()
             ' Only the selected ids are examined, so nothing else in the drawing adds to the
             ' totals.
-            ids = New Gssoft.Gscad.DatabaseServices.ObjectIdCollection(ss.GetObjectIds())
+            Dim ids As Gssoft.Gscad.DatabaseServices.ObjectIdCollection = New Gssoft.Gscad.DatabaseServices.ObjectIdCollection(ss.GetObjectIds())
 
             For Each id As ObjectId In ids
                 Dim ent As Gssoft.Gscad.DatabaseServices.Entity = tr.GetObject(id, Gssoft.Gscad.DatabaseServices.OpenMode.ForRead)
@@ -925,8 +924,7 @@ Module Module1
 
             Dim pointResult As Point3d = treba_li_ovo.Value
             ' Z is dropped so the whole table lies in the XY plane at elevation 0.
-            Dim tp As Point3d = New Point3d(pointResult.X, pointResult.Y, 0)
-            pointResult = tp
+            pointResult = New Point3d(pointResult.X, pointResult.Y, 0)
 
 
             ' Escape ends the command before any table entity is added, so nothing is committed.
@@ -977,10 +975,10 @@ Module Module1
             ' appear only once, above that first row. It is reset before each section.
             Dim pp_counter As Integer = 0
 
-            Dim tocka_1, tocka_2_1, tocka_3_1, tocka_4_1 As Point3d
+            Dim tocka_1 As Point3d
             Dim tocka_2, tocka_3, tocka_4, tocka_5, tocka_6 As Point3d
             Dim tocka_8, tocka_16, tocka_18 As Point3d
-            Dim tocka_24, tocka_41 As Point3d
+            Dim tocka_24 As Point3d
 
             ' First section: catalogue indices 0 to 6, each listed only when its summed length is
             ' not zero.
@@ -995,7 +993,7 @@ Module Module1
 
                     ' Each row is 1400 × aa wide and 50 × aa high. This line is its top edge,
                     ' starting at pointResult, which is the row's top-left corner.
-                    tocka_1 = PolarPoint(pointResult, (Math.PI * 2) * (0 / 360.0), 1400 * aa)
+                    tocka_1 = PolarPoint(pointResult, 0, 1400 * aa)
                     crta = New Gssoft.Gscad.DatabaseServices.Line(pointResult, tocka_1)
                     crta.SetDatabaseDefaults(db)
                     crta.Visible = True
@@ -1005,15 +1003,12 @@ Module Module1
                     ' tocka_2 is the row's bottom-left corner, and tocka_3 is the midpoint of its
                     ' left edge. Text is centred 100, 300 and 900 × aa to the right of tocka_3.
                     ' With aa 10, the code sits 1000 to the right of the corner and 250 below it.
-                    tocka_2_1 = PolarPoint(pointResult, 4.71238898, 50 * aa)
-                    tocka_2 = tocka_2_1
+                    tocka_2 = PolarPoint(pointResult, 3 * Math.PI / 2, 50 * aa)
 
 
-                    tocka_3_1 = PolarPoint(pointResult, 4.71238898, 25 * aa)
-                    tocka_3 = tocka_3_1
+                    tocka_3 = PolarPoint(pointResult, 3 * Math.PI / 2, 25 * aa)
 
-                    tocka_4_1 = PolarPoint(tocka_3, (Math.PI * 2) * (0 / 360.0), 100 * aa)
-                    tocka_4 = tocka_4_1
+                    tocka_4 = PolarPoint(tocka_3, 0, 100 * aa)
 
                     Dim text79 As DBText = New DBText()
                     text79.SetDatabaseDefaults(db)
@@ -1032,8 +1027,7 @@ Module Module1
 
                         ' Header text is placed 50 × aa above the cell text, which is 25 × aa
                         ' above the row's top edge and outside the drawn grid.
-                        Dim tocka_16_1 = PolarPoint(tocka_4, 1.57227001136936, 50 * aa)
-                        tocka_16 = tocka_16_1
+                        tocka_16 = PolarPoint(tocka_4, 1.57227001136936, 50 * aa)
 
                         Dim text79_opis As DBText = New DBText()
                         text79_opis.SetDatabaseDefaults(db)
@@ -1050,8 +1044,7 @@ Module Module1
                     End If
 
 
-                    Dim tocka_5_1 = PolarPoint(tocka_3, (Math.PI * 2) * (0 / 360.0), 300 * aa)
-                    tocka_5 = tocka_5_1
+                    tocka_5 = PolarPoint(tocka_3, 0, 300 * aa)
 
                     Dim text81 As DBText = New DBText()
                     text81.SetDatabaseDefaults(db)
@@ -1068,8 +1061,7 @@ Module Module1
 
                     If pp_counter = 0 Then
 
-                        Dim tocka_18_1 = PolarPoint(tocka_5, 1.57227001136936, 50 * aa)
-                        tocka_18 = tocka_18_1
+                        tocka_18 = PolarPoint(tocka_5, 1.57227001136936, 50 * aa)
 
                         Dim text81_opis As DBText = New DBText()
                         text81_opis.SetDatabaseDefaults(db)
@@ -1085,8 +1077,7 @@ Module Module1
 
                     End If
 
-                    Dim tocka_8_1 = PolarPoint(tocka_3, (Math.PI * 2) * (0 / 360.0), 900 * aa)
-                    tocka_8 = tocka_8_1
+                    tocka_8 = PolarPoint(tocka_3, 0, 900 * aa)
 
 
                     Dim text86 As DBText = New DBText()
@@ -1103,8 +1094,7 @@ Module Module1
 
                     If pp_counter = 0 Then
 
-                        Dim tocka_24_1 = PolarPoint(tocka_8, 1.57227001136936, 50 * aa)
-                        tocka_24 = tocka_24_1
+                        tocka_24 = PolarPoint(tocka_8, 1.57227001136936, 50 * aa)
 
                         Dim text86_opis As DBText = New DBText()
                         text86_opis.SetDatabaseDefaults(db)
@@ -1126,8 +1116,7 @@ Module Module1
 
                     ' The remaining borders are the left, bottom and right edges; the top edge was
                     ' drawn first. Each following row's top edge lies on this row's bottom edge.
-                    Dim tocka_2_2 = PolarPoint(tocka_2, (Math.PI * 2) * (0 / 360.0), 1400 * aa)
-                    tocka_6 = tocka_2_2
+                    tocka_6 = PolarPoint(tocka_2, 0, 1400 * aa)
 
                     crta = New Gssoft.Gscad.DatabaseServices.Line(pointResult, tocka_2)
                     crta.SetDatabaseDefaults(db)
@@ -1148,16 +1137,11 @@ Module Module1
                     tr.AddNewlyCreatedDBObject(crta, True)
 
 
-                    Dim tocka_9_b As Point3d
-                    Dim tocka_10_b As Point3d
-
                     ' Column dividers at 200 and 400 × aa separate the code, quantity and
                     ' description columns.
-                    Dim tocka_1_1 = PolarPoint(pointResult, (Math.PI * 2) * (0 / 360.0), 200 * aa)
-                    tocka_9_b = tocka_1_1
+                    Dim tocka_9_b As Point3d = PolarPoint(pointResult, 0, 200 * aa)
 
-                    Dim tocka_2_2_1 = PolarPoint(tocka_2, (Math.PI * 2) * (0 / 360.0), 200 * aa)
-                    tocka_10_b = tocka_2_2_1
+                    Dim tocka_10_b As Point3d = PolarPoint(tocka_2, 0, 200 * aa)
 
                     crta = New Gssoft.Gscad.DatabaseServices.Line(tocka_9_b, tocka_10_b)
                     crta.SetDatabaseDefaults(db)
@@ -1166,14 +1150,9 @@ Module Module1
                     tr.AddNewlyCreatedDBObject(crta, True)
 
 
-                    Dim tocka_11_b As Point3d
-                    Dim tocka_12_b As Point3d
+                    Dim tocka_11_b As Point3d = PolarPoint(pointResult, 0, 400 * aa)
 
-                    Dim tocka_11_b_1 = PolarPoint(pointResult, (Math.PI * 2) * (0 / 360.0), 400 * aa)
-                    tocka_11_b = tocka_11_b_1
-
-                    Dim tocka_12_b_1 = PolarPoint(tocka_2, (Math.PI * 2) * (0 / 360.0), 400 * aa)
-                    tocka_12_b = tocka_12_b_1
+                    Dim tocka_12_b As Point3d = PolarPoint(tocka_2, 0, 400 * aa)
 
 
                     crta = New Gssoft.Gscad.DatabaseServices.Line(tocka_11_b, tocka_12_b)
@@ -1194,10 +1173,7 @@ Module Module1
                 ' before the next section.
                 If i = 6 Then
 
-                    Dim tocka_1_19 = PolarPoint(pointResult, 4.71238898, 100 * aa)
-                    tocka_41 = tocka_1_19
-
-                    pointResult = tocka_41
+                    pointResult = PolarPoint(pointResult, 3 * Math.PI / 2, 100 * aa)
 
                 End If
 
@@ -1216,22 +1192,19 @@ Module Module1
 
                 Else
 
-                    tocka_1 = PolarPoint(pointResult, (Math.PI * 2) * (0 / 360.0), 1400 * aa)
+                    tocka_1 = PolarPoint(pointResult, 0, 1400 * aa)
                     crta = New Gssoft.Gscad.DatabaseServices.Line(pointResult, tocka_1)
                     crta.SetDatabaseDefaults(db)
                     crta.Visible = True
                     btr.AppendEntity(crta)
                     tr.AddNewlyCreatedDBObject(crta, True)
 
-                    tocka_2_1 = PolarPoint(pointResult, 4.71238898, 50 * aa)
-                    tocka_2 = tocka_2_1
+                    tocka_2 = PolarPoint(pointResult, 3 * Math.PI / 2, 50 * aa)
 
 
-                    tocka_3_1 = PolarPoint(pointResult, 4.71238898, 25 * aa)
-                    tocka_3 = tocka_3_1
+                    tocka_3 = PolarPoint(pointResult, 3 * Math.PI / 2, 25 * aa)
 
-                    tocka_4_1 = PolarPoint(tocka_3, (Math.PI * 2) * (0 / 360.0), 100 * aa)
-                    tocka_4 = tocka_4_1
+                    tocka_4 = PolarPoint(tocka_3, 0, 100 * aa)
 
                     Dim text79 As DBText = New DBText()
                     text79.SetDatabaseDefaults(db)
@@ -1248,8 +1221,7 @@ Module Module1
 
                     If pp_counter = 0 Then
 
-                        Dim tocka_16_1 = PolarPoint(tocka_4, 1.57227001136936, 50 * aa)
-                        tocka_16 = tocka_16_1
+                        tocka_16 = PolarPoint(tocka_4, 1.57227001136936, 50 * aa)
 
                         Dim text79_opis As DBText = New DBText()
                         text79_opis.SetDatabaseDefaults(db)
@@ -1269,8 +1241,7 @@ Module Module1
                     End If
 
 
-                    Dim tocka_5_1 = PolarPoint(tocka_3, (Math.PI * 2) * (0 / 360.0), 300 * aa)
-                    tocka_5 = tocka_5_1
+                    tocka_5 = PolarPoint(tocka_3, 0, 300 * aa)
 
                     Dim text81 As DBText = New DBText()
                     text81.SetDatabaseDefaults(db)
@@ -1287,8 +1258,7 @@ Module Module1
 
                     If pp_counter = 0 Then
 
-                        Dim tocka_18_1 = PolarPoint(tocka_5, 1.57227001136936, 50 * aa)
-                        tocka_18 = tocka_18_1
+                        tocka_18 = PolarPoint(tocka_5, 1.57227001136936, 50 * aa)
 
                         Dim text81_opis As DBText = New DBText()
                         text81_opis.SetDatabaseDefaults(db)
@@ -1305,8 +1275,7 @@ Module Module1
                     End If
 
 
-                    Dim tocka_8_1 = PolarPoint(tocka_3, (Math.PI * 2) * (0 / 360.0), 900 * aa)
-                    tocka_8 = tocka_8_1
+                    tocka_8 = PolarPoint(tocka_3, 0, 900 * aa)
 
 
                     Dim text86 As DBText = New DBText()
@@ -1324,8 +1293,7 @@ Module Module1
 
                     If pp_counter = 0 Then
 
-                        Dim tocka_24_1 = PolarPoint(tocka_8, 1.57227001136936, 50 * aa)
-                        tocka_24 = tocka_24_1
+                        tocka_24 = PolarPoint(tocka_8, 1.57227001136936, 50 * aa)
 
                         Dim text86_opis As DBText = New DBText()
                         text86_opis.SetDatabaseDefaults(db)
@@ -1342,8 +1310,7 @@ Module Module1
 
                     End If
 
-                    Dim tocka_2_2 = PolarPoint(tocka_2, (Math.PI * 2) * (0 / 360.0), 1400 * aa)
-                    tocka_6 = tocka_2_2
+                    tocka_6 = PolarPoint(tocka_2, 0, 1400 * aa)
 
                     crta = New Gssoft.Gscad.DatabaseServices.Line(pointResult, tocka_2)
                     crta.SetDatabaseDefaults(db)
@@ -1364,14 +1331,9 @@ Module Module1
                     tr.AddNewlyCreatedDBObject(crta, True)
 
 
-                    Dim tocka_9_b As Point3d
-                    Dim tocka_10_b As Point3d
+                    Dim tocka_9_b As Point3d = PolarPoint(pointResult, 0, 200 * aa)
 
-                    Dim tocka_1_1 = PolarPoint(pointResult, (Math.PI * 2) * (0 / 360.0), 200 * aa)
-                    tocka_9_b = tocka_1_1
-
-                    Dim tocka_2_2_1 = PolarPoint(tocka_2, (Math.PI * 2) * (0 / 360.0), 200 * aa)
-                    tocka_10_b = tocka_2_2_1
+                    Dim tocka_10_b As Point3d = PolarPoint(tocka_2, 0, 200 * aa)
 
                     crta = New Gssoft.Gscad.DatabaseServices.Line(tocka_9_b, tocka_10_b)
                     crta.SetDatabaseDefaults(db)
@@ -1380,14 +1342,9 @@ Module Module1
                     tr.AddNewlyCreatedDBObject(crta, True)
 
 
-                    Dim tocka_11_b As Point3d
-                    Dim tocka_12_b As Point3d
+                    Dim tocka_11_b As Point3d = PolarPoint(pointResult, 0, 400 * aa)
 
-                    Dim tocka_11_b_1 = PolarPoint(pointResult, (Math.PI * 2) * (0 / 360.0), 400 * aa)
-                    tocka_11_b = tocka_11_b_1
-
-                    Dim tocka_12_b_1 = PolarPoint(tocka_2, (Math.PI * 2) * (0 / 360.0), 400 * aa)
-                    tocka_12_b = tocka_12_b_1
+                    Dim tocka_12_b As Point3d = PolarPoint(tocka_2, 0, 400 * aa)
 
 
                     crta = New Gssoft.Gscad.DatabaseServices.Line(tocka_11_b, tocka_12_b)
@@ -1397,9 +1354,7 @@ Module Module1
                     tr.AddNewlyCreatedDBObject(crta, True)
 
 
-                    ' tocka_2_1 equals tocka_2 here, so rows stack exactly as they do in the first
-                    ' section.
-                    pointResult = tocka_2_1
+                    pointResult = tocka_2
 
                 End If
 
@@ -1407,10 +1362,7 @@ Module Module1
                 ' 55 is below 7, the loop body never runs and no gap is left.
                 If i = katalog_sifra.Count - 55 Then
 
-                    Dim tocka_1_19 = PolarPoint(pointResult, 4.71238898, 100 * aa)
-                    tocka_41 = tocka_1_19
-
-                    pointResult = tocka_41
+                    pointResult = PolarPoint(pointResult, 3 * Math.PI / 2, 100 * aa)
 
                 End If
 
@@ -1431,22 +1383,19 @@ Module Module1
 
                 Else
 
-                    tocka_1 = PolarPoint(pointResult, (Math.PI * 2) * (0 / 360.0), 1400 * aa)
+                    tocka_1 = PolarPoint(pointResult, 0, 1400 * aa)
                     crta = New Gssoft.Gscad.DatabaseServices.Line(pointResult, tocka_1)
                     crta.SetDatabaseDefaults(db)
                     crta.Visible = True
                     btr.AppendEntity(crta)
                     tr.AddNewlyCreatedDBObject(crta, True)
 
-                    tocka_2_1 = PolarPoint(pointResult, 4.71238898, 50 * aa)
-                    tocka_2 = tocka_2_1
+                    tocka_2 = PolarPoint(pointResult, 3 * Math.PI / 2, 50 * aa)
 
 
-                    tocka_3_1 = PolarPoint(pointResult, 4.71238898, 25 * aa)
-                    tocka_3 = tocka_3_1
+                    tocka_3 = PolarPoint(pointResult, 3 * Math.PI / 2, 25 * aa)
 
-                    tocka_4_1 = PolarPoint(tocka_3, (Math.PI * 2) * (0 / 360.0), 100 * aa)
-                    tocka_4 = tocka_4_1
+                    tocka_4 = PolarPoint(tocka_3, 0, 100 * aa)
 
                     Dim text79 As DBText = New DBText()
                     text79.SetDatabaseDefaults(db)
@@ -1462,8 +1411,7 @@ Module Module1
 
                     If pp_counter = 0 Then
 
-                        Dim tocka_16_1 = PolarPoint(tocka_4, 1.57227001136936, 50 * aa)
-                        tocka_16 = tocka_16_1
+                        tocka_16 = PolarPoint(tocka_4, 1.57227001136936, 50 * aa)
 
                         Dim text79_opis As DBText = New DBText()
                         text79_opis.SetDatabaseDefaults(db)
@@ -1479,8 +1427,7 @@ Module Module1
 
                     End If
 
-                    Dim tocka_5_1 = PolarPoint(tocka_3, (Math.PI * 2) * (0 / 360.0), 300 * aa)
-                    tocka_5 = tocka_5_1
+                    tocka_5 = PolarPoint(tocka_3, 0, 300 * aa)
 
                     Dim text81 As DBText = New DBText()
                     text81.SetDatabaseDefaults(db)
@@ -1496,8 +1443,7 @@ Module Module1
 
                     If pp_counter = 0 Then
 
-                        Dim tocka_18_1 = PolarPoint(tocka_5, 1.57227001136936, 50 * aa)
-                        tocka_18 = tocka_18_1
+                        tocka_18 = PolarPoint(tocka_5, 1.57227001136936, 50 * aa)
 
                         Dim text81_opis As DBText = New DBText()
                         text81_opis.SetDatabaseDefaults(db)
@@ -1514,8 +1460,7 @@ Module Module1
                     End If
 
 
-                    Dim tocka_8_1 = PolarPoint(tocka_3, (Math.PI * 2) * (0 / 360.0), 900 * aa)
-                    tocka_8 = tocka_8_1
+                    tocka_8 = PolarPoint(tocka_3, 0, 900 * aa)
 
 
                     Dim text86 As DBText = New DBText()
@@ -1533,8 +1478,7 @@ Module Module1
 
                     If pp_counter = 0 Then
 
-                        Dim tocka_24_1 = PolarPoint(tocka_8, 1.57227001136936, 50 * aa)
-                        tocka_24 = tocka_24_1
+                        tocka_24 = PolarPoint(tocka_8, 1.57227001136936, 50 * aa)
 
                         Dim text86_opis As DBText = New DBText()
                         text86_opis.SetDatabaseDefaults(db)
@@ -1552,8 +1496,7 @@ Module Module1
                     End If
 
 
-                    Dim tocka_2_2 = PolarPoint(tocka_2, (Math.PI * 2) * (0 / 360.0), 1400 * aa)
-                    tocka_6 = tocka_2_2
+                    tocka_6 = PolarPoint(tocka_2, 0, 1400 * aa)
 
                     crta = New Gssoft.Gscad.DatabaseServices.Line(pointResult, tocka_2)
                     crta.SetDatabaseDefaults(db)
@@ -1574,14 +1517,9 @@ Module Module1
                     tr.AddNewlyCreatedDBObject(crta, True)
 
 
-                    Dim tocka_9_b As Point3d
-                    Dim tocka_10_b As Point3d
+                    Dim tocka_9_b As Point3d = PolarPoint(pointResult, 0, 200 * aa)
 
-                    Dim tocka_1_1 = PolarPoint(pointResult, (Math.PI * 2) * (0 / 360.0), 200 * aa)
-                    tocka_9_b = tocka_1_1
-
-                    Dim tocka_2_2_1 = PolarPoint(tocka_2, (Math.PI * 2) * (0 / 360.0), 200 * aa)
-                    tocka_10_b = tocka_2_2_1
+                    Dim tocka_10_b As Point3d = PolarPoint(tocka_2, 0, 200 * aa)
 
                     crta = New Gssoft.Gscad.DatabaseServices.Line(tocka_9_b, tocka_10_b)
                     crta.SetDatabaseDefaults(db)
@@ -1590,14 +1528,9 @@ Module Module1
                     tr.AddNewlyCreatedDBObject(crta, True)
 
 
-                    Dim tocka_11_b As Point3d
-                    Dim tocka_12_b As Point3d
+                    Dim tocka_11_b As Point3d = PolarPoint(pointResult, 0, 400 * aa)
 
-                    Dim tocka_11_b_1 = PolarPoint(pointResult, (Math.PI * 2) * (0 / 360.0), 400 * aa)
-                    tocka_11_b = tocka_11_b_1
-
-                    Dim tocka_12_b_1 = PolarPoint(tocka_2, (Math.PI * 2) * (0 / 360.0), 400 * aa)
-                    tocka_12_b = tocka_12_b_1
+                    Dim tocka_12_b As Point3d = PolarPoint(tocka_2, 0, 400 * aa)
 
 
                     crta = New Gssoft.Gscad.DatabaseServices.Line(tocka_11_b, tocka_12_b)
@@ -1609,7 +1542,7 @@ Module Module1
 
                     ' Same downward stacking as the earlier sections: the next row's top-left
                     ' corner is this row's bottom-left corner.
-                    pointResult = tocka_2_1
+                    pointResult = tocka_2
 
                 End If
 
