@@ -54,9 +54,6 @@ Namespace Gssoft.Gscad.DatabaseServices
     Public Class ObjectIdCollection
         Inherits List(Of ObjectId)
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(ids As ObjectId())
             MyBase.New(ids)
         End Sub
