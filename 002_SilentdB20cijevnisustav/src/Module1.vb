@@ -265,152 +265,152 @@ Module Module1
         ' A side database with no document holds the DWG read from disk. It is disposed at the end
         ' of the outer Using, after Insert has taken its content into the active drawing.
         Try
-        Using db As Gssoft.Gscad.DatabaseServices.Database = New Gssoft.Gscad.DatabaseServices.Database(False, True)
+            Using db As Gssoft.Gscad.DatabaseServices.Database = New Gssoft.Gscad.DatabaseServices.Database(False, True)
 
-            db.ReadDwgFile(sifra_l, System.IO.FileShare.Read, True, Nothing)
-            Using tr As Gssoft.Gscad.DatabaseServices.Transaction = dokument.TransactionManager.StartTransaction()
-                ' The block is named after the file name without folder or extension, for example
-                ' "X_G" for ...\X_G.dwg. Passing True as Insert's last argument keeps the side
-                ' database intact.
-                Dim blockName As String = Gssoft.Gscad.DatabaseServices.SymbolUtilityServices.GetBlockNameFromInsertPathName(sifra_l)
-                naziv_l = blockName
-                blokId = baza.Insert(blockName, db, True)
-                ' A null id ends the routine before any reference is created. The transaction is
-                ' then disposed without a commit.
-                If blokId.IsNull Then
-                    ed.WriteMessage(vbLf & "Failed to insert block")
-                    Return
-                End If
-                Dim br As Gssoft.Gscad.DatabaseServices.BlockTableRecord = tr.GetObject(baza.CurrentSpaceId, Gssoft.Gscad.DatabaseServices.OpenMode.ForWrite)
-                ' The reference is built at the origin and moved to insertna_tocka only after it
-                ' is in the database. The identity transform below leaves it where it is.
-                Dim bref As New Gssoft.Gscad.DatabaseServices.BlockReference(New Gssoft.Gscad.Geometry.Point3d(0, 0, 0), blokId)
+                db.ReadDwgFile(sifra_l, System.IO.FileShare.Read, True, Nothing)
+                Using tr As Gssoft.Gscad.DatabaseServices.Transaction = dokument.TransactionManager.StartTransaction()
+                    ' The block is named after the file name without folder or extension, for example
+                    ' "X_G" for ...\X_G.dwg. Passing True as Insert's last argument keeps the side
+                    ' database intact.
+                    Dim blockName As String = Gssoft.Gscad.DatabaseServices.SymbolUtilityServices.GetBlockNameFromInsertPathName(sifra_l)
+                    naziv_l = blockName
+                    blokId = baza.Insert(blockName, db, True)
+                    ' A null id ends the routine before any reference is created. The transaction is
+                    ' then disposed without a commit.
+                    If blokId.IsNull Then
+                        ed.WriteMessage(vbLf & "Failed to insert block")
+                        Return
+                    End If
+                    Dim br As Gssoft.Gscad.DatabaseServices.BlockTableRecord = tr.GetObject(baza.CurrentSpaceId, Gssoft.Gscad.DatabaseServices.OpenMode.ForWrite)
+                    ' The reference is built at the origin and moved to insertna_tocka only after it
+                    ' is in the database. The identity transform below leaves it where it is.
+                    Dim bref As New Gssoft.Gscad.DatabaseServices.BlockReference(New Gssoft.Gscad.Geometry.Point3d(0, 0, 0), blokId)
 
-                Dim mtx As Gssoft.Gscad.Geometry.Matrix3d = Gssoft.Gscad.Geometry.Matrix3d.Identity
+                    Dim mtx As Gssoft.Gscad.Geometry.Matrix3d = Gssoft.Gscad.Geometry.Matrix3d.Identity
 
-                ' Apply the transformation matrix to the
-                ' BlockReference object
-                bref.TransformBy(mtx)
+                    ' Apply the transformation matrix to the
+                    ' BlockReference object
+                    bref.TransformBy(mtx)
 
-                Dim scale As Gssoft.Gscad.Geometry.Scale3d
+                    Dim scale As Gssoft.Gscad.Geometry.Scale3d
 
-                'povecavanje
-                scale = New Scale3d(skala, skala, skala)
-                ' skala applies equally on all three axes. The same factor also scales the labels
-                ' drawn by ispis_teksta.
-                bref.ScaleFactors = scale
+                    'povecavanje
+                    scale = New Scale3d(skala, skala, skala)
+                    ' skala applies equally on all three axes. The same factor also scales the labels
+                    ' drawn by ispis_teksta.
+                    bref.ScaleFactors = scale
 
-                ' Check if the 'SILENTDB20' app name exists, add it if it
-                ' doesn't
-                Dim dt As Gssoft.Gscad.DatabaseServices.RegAppTable = tr.GetObject(baza.RegAppTableId, Gssoft.Gscad.DatabaseServices.OpenMode.ForRead)
-                ' XData can only be attached under a registered application name. SILENTDB20 is
-                ' therefore added to the RegApp table the first time it is used in a drawing, and
-                ' specifikacija repeats the same check.
-                If Not dt.Has("SILENTDB20") Then
-                    dt.UpgradeOpen()
-                    Dim rat As Gssoft.Gscad.DatabaseServices.RegAppTableRecord = New Gssoft.Gscad.DatabaseServices.RegAppTableRecord()
-                    rat.Name = "SILENTDB20"
-                    dt.Add(rat)
-                    tr.AddNewlyCreatedDBObject(rat, True)
-                End If
-
-
-                        '_____________________________________________________________________XDATA UNOS_________________________________
+                    ' Check if the 'SILENTDB20' app name exists, add it if it
+                    ' doesn't
+                    Dim dt As Gssoft.Gscad.DatabaseServices.RegAppTable = tr.GetObject(baza.RegAppTableId, Gssoft.Gscad.DatabaseServices.OpenMode.ForRead)
+                    ' XData can only be attached under a registered application name. SILENTDB20 is
+                    ' therefore added to the RegApp table the first time it is used in a drawing, and
+                    ' specifikacija repeats the same check.
+                    If Not dt.Has("SILENTDB20") Then
+                        dt.UpgradeOpen()
+                        Dim rat As Gssoft.Gscad.DatabaseServices.RegAppTableRecord = New Gssoft.Gscad.DatabaseServices.RegAppTableRecord()
+                        rat.Name = "SILENTDB20"
+                        dt.Add(rat)
+                        tr.AddNewlyCreatedDBObject(rat, True)
+                    End If
 
 
-                        Dim sustav As String = "cm"
+                    '_____________________________________________________________________XDATA UNOS_________________________________
 
 
-                        ' Unit tag written into the XData. It defaults to cm, RadioButton4 gives
-                        ' mm and RadioButton5 gives cm. specifikacija uses this tag to convert
-                        ' stored lengths to metres.
-                        If MYPALLETEWD.RadioButton4.Checked = True Then
-
-                            sustav = "mm"
-
-                        End If
-
-                        If MYPALLETEWD.RadioButton5.Checked = True Then
-
-                            sustav = "cm"
-
-                        End If
-
-                        ' Restores the commas that the CSV encodes as '$' inside names, because
-                        ' the file itself is split on commas.
-                        naziv_cijevi = naziv_cijevi.Replace("$", ",")
+                    Dim sustav As String = "cm"
 
 
-                        ' Eleven fixed positions that specifikacija reads by index: 0 is the
-                        ' application name, 1 the code, 2 the DN, 3 the name, 4 the unit and 5 the
-                        ' length, with 6 to 10 holding further fields. A connector writes "-" at
-                        ' position 5, and that is what makes specifikacija count it as one piece
-                        ' instead of adding a length.
-                        Dim values(10) As Gssoft.Gscad.DatabaseServices.TypedValue
-                        values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1001, "SILENTDB20"), 0)
-                        values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, sifra_cijevi), 1)
-                        values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, dn_cijevi), 2)
-                        values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, naziv_cijevi), 3)
-                        values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, sustav), 4)
-                        values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, "-"), 5)
-                        values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, "-"), 6)
-                        values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, "-"), 7)
-                        values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, "-"), 8)
-                        values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, "-"), 9)
-                        values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, "-"), 10)
+                    ' Unit tag written into the XData. It defaults to cm, RadioButton4 gives
+                    ' mm and RadioButton5 gives cm. specifikacija uses this tag to convert
+                    ' stored lengths to metres.
+                    If MYPALLETEWD.RadioButton4.Checked = True Then
+
+                        sustav = "mm"
+
+                    End If
+
+                    If MYPALLETEWD.RadioButton5.Checked = True Then
+
+                        sustav = "cm"
+
+                    End If
+
+                    ' Restores the commas that the CSV encodes as '$' inside names, because
+                    ' the file itself is split on commas.
+                    naziv_cijevi = naziv_cijevi.Replace("$", ",")
 
 
-                        Dim rb As Gssoft.Gscad.DatabaseServices.ResultBuffer = New Gssoft.Gscad.DatabaseServices.ResultBuffer(values)
-                        ' XData is set before the reference is appended, so the entity enters the
-                        ' database already tagged and the selection filter in specifikacija can
-                        ' find it.
-                        bref.XData = rb
-                        br.AppendEntity(bref)
-
-                        ' Applied after appending, so the reference takes the drawing's current
-                        ' layer, colour and other defaults.
-                        bref.SetDatabaseDefaults()
-
-
-                        tr.AddNewlyCreatedDBObject(bref, True)
-
-                        ' Position and rotation are set last. The rotation is in radians about the
-                        ' insertion point.
-                        bref.Position = insertna_tocka
-
-
-                        bref.Rotation = rotacija
+                    ' Eleven fixed positions that specifikacija reads by index: 0 is the
+                    ' application name, 1 the code, 2 the DN, 3 the name, 4 the unit and 5 the
+                    ' length, with 6 to 10 holding further fields. A connector writes "-" at
+                    ' position 5, and that is what makes specifikacija count it as one piece
+                    ' instead of adding a length.
+                    Dim values(10) As Gssoft.Gscad.DatabaseServices.TypedValue
+                    values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1001, "SILENTDB20"), 0)
+                    values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, sifra_cijevi), 1)
+                    values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, dn_cijevi), 2)
+                    values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, naziv_cijevi), 3)
+                    values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, sustav), 4)
+                    values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, "-"), 5)
+                    values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, "-"), 6)
+                    values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, "-"), 7)
+                    values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, "-"), 8)
+                    values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, "-"), 9)
+                    values.SetValue(New Gssoft.Gscad.DatabaseServices.TypedValue(1000, "-"), 10)
 
 
-                        ' This edits the shared block definition, not just this reference, so
-                        ' every reference to the same block is affected. Entities on layer
-                        ' CP_NOPRINT are made invisible. Every other entity is moved to layer 0,
-                        ' so it is displayed with the layer properties of the reference that shows
-                        ' it.
-                        Using btr As Gssoft.Gscad.DatabaseServices.BlockTableRecord = bref.BlockTableRecord.GetObject(OpenMode.ForWrite)
-                            For Each subObjId As ObjectId In btr
-                                Dim subEnt As Entity = subObjId.GetObject(OpenMode.ForWrite)
-                                If subEnt.Layer = "CP_NOPRINT" Then
-                                    subEnt.Visible = False
-                                Else
-                                    subEnt.Layer = "0"
-                                End If
-                            Next
-                        End Using
+                    Dim rb As Gssoft.Gscad.DatabaseServices.ResultBuffer = New Gssoft.Gscad.DatabaseServices.ResultBuffer(values)
+                    ' XData is set before the reference is appended, so the entity enters the
+                    ' database already tagged and the selection filter in specifikacija can
+                    ' find it.
+                    bref.XData = rb
+                    br.AppendEntity(bref)
+
+                    ' Applied after appending, so the reference takes the drawing's current
+                    ' layer, colour and other defaults.
+                    bref.SetDatabaseDefaults()
 
 
-                        ' The commit makes the definition, the reference, its XData and the RegApp
-                        ' entry permanent together.
-                        tr.Commit()
-                        tr.Dispose()
+                    tr.AddNewlyCreatedDBObject(bref, True)
+
+                    ' Position and rotation are set last. The rotation is in radians about the
+                    ' insertion point.
+                    bref.Position = insertna_tocka
+
+
+                    bref.Rotation = rotacija
+
+
+                    ' This edits the shared block definition, not just this reference, so
+                    ' every reference to the same block is affected. Entities on layer
+                    ' CP_NOPRINT are made invisible. Every other entity is moved to layer 0,
+                    ' so it is displayed with the layer properties of the reference that shows
+                    ' it.
+                    Using btr As Gssoft.Gscad.DatabaseServices.BlockTableRecord = bref.BlockTableRecord.GetObject(OpenMode.ForWrite)
+                        For Each subObjId As ObjectId In btr
+                            Dim subEnt As Entity = subObjId.GetObject(OpenMode.ForWrite)
+                            If subEnt.Layer = "CP_NOPRINT" Then
+                                subEnt.Visible = False
+                            Else
+                                subEnt.Layer = "0"
+                            End If
+                        Next
+                    End Using
+
+
+                    ' The commit makes the definition, the reference, its XData and the RegApp
+                    ' entry permanent together.
+                    tr.Commit()
+                    tr.Dispose()
 
                 End Using
 
-        End Using
+            End Using
 
         Finally
-        ' Puts back the INSUNITS value that was saved before the insert.
-        Gssoft.Gscad.ApplicationServices.Core.Application.SetSystemVariable("INSUNITS", koordinatni_sustav)
+            ' Puts back the INSUNITS value that was saved before the insert.
+            Gssoft.Gscad.ApplicationServices.Core.Application.SetSystemVariable("INSUNITS", koordinatni_sustav)
         End Try
 
 
