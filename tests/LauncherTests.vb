@@ -7,7 +7,7 @@ Public Class LauncherTests
 
     Private Shared ReadOnly Bin As String = TestContext.CurrentContext.TestDirectory
 
-    ' L1: once shown, the launcher has no control box and carries the balloon tooltips of Form1_Shown.
+    ' Once shown, the launcher has no control box and carries the balloon tooltips of Form1_Shown.
     <Test>
     Public Sub WindowOpensWithTooltipsAndNoControlBox()
         Using form As New SilentdB20_.Form1()
@@ -21,7 +21,7 @@ Public Class LauncherTests
         End Using
     End Sub
 
-    ' L2: a start button saves its folder as Putanja, netloads the plug-in, whose SILENTDB20 opens the palette, and
+    ' A start button saves its folder as Putanja, netloads the plug-in, whose SILENTDB20 opens the palette, and
     ' the launcher ends once the palette is closed; also from a folder whose path holds a space.
     <TestCase(""), TestCase("Program Files")>
     Public Sub StartButtonLoadsPlugInAndRunsSilentdb20(folderWithSpace As String)
@@ -36,7 +36,7 @@ Public Class LauncherTests
         Assert.That(RunChild(Bin, "Putanja").output, [Is].EqualTo(folder & "\" & vbLf))
     End Sub
 
-    ' L3: an attach button does the same through GetObject(, ProgId), here with the plain netload form; the
+    ' An attach button does the same through GetObject(, ProgId), here with the plain netload form; the
     ' GstarCAD one finds its plug-in from a folder whose path holds a space.
     <Test>
     Public Sub AttachButtonSendsNetloadThenSilentdb20()
@@ -50,7 +50,7 @@ Public Class LauncherTests
             "Command: (command ""SILENTDB20"")" & vbLf & "Window: Silent dB20 cijevni sustav" & vbLf))
     End Sub
 
-    ' L4: Button1 ends the program.
+    ' Button1 ends the program.
     <Test>
     Public Sub ExitButtonEndsProgram()
         Dim child = RunChild(Bin, "Button1")

@@ -21,7 +21,7 @@ Public Class PluginTests
         Application.DoEvents()
     End Sub
 
-    ' P1: SILENTDB20 takes ROOT_FOLDER from the registry and shows MYPALLETEWD in the palette.
+    ' SILENTDB20 takes ROOT_FOLDER from the registry and shows MYPALLETEWD in the palette.
     <Test>
     Public Sub Silentdb20ShowsPaletteWithRootFolderFromRegistry()
         Assert.That(ROOT_FOLDER, [Is].EqualTo(Folder))
@@ -30,7 +30,7 @@ Public Class PluginTests
         Assert.That(File.Exists(ROOT_FOLDER & "Spojevi\SP1\Opis.csv"), [Is].True)
     End Sub
 
-    ' P2: Button14 steps through the DNs of the selected connector catalogue and wraps round.
+    ' Button14 steps through the DNs of the selected connector catalogue and wraps round.
     <Test>
     Public Sub Button14StepsThroughSelectedCatalogue()
         MYPALLETEWD.RadioButton6.Checked = True
@@ -41,7 +41,7 @@ Public Class PluginTests
         Assert.That(Clicks(9), [Is].EquivalentTo({"DN32", "DN40", "DN50", "DN56", "DN75", "DN90", "DN110", "DN125", "DN160"}))
     End Sub
 
-    ' P3: Spoj places the selected connector at the typed point, turned toward the second point, scaled by skala
+    ' Spoj places the selected connector at the typed point, turned toward the second point, scaled by skala
     ' (cm: 0.1), tagged with the eleven XData values, and puts INSUNITS back as it was.
     <Test>
     Public Sub SpojInsertsConnectorAtTypedPointTowardSecondPoint()
@@ -76,7 +76,7 @@ Public Class PluginTests
         Assert.That(output, Does.Contain("point=(122.8,-4.15,0) align=TextCenter/TextTop rotation=0 height=18 text=""DN75"""))
     End Sub
 
-    ' P4: the length goes above the run and the DN below it, readable whichever way the run was drawn; the current
+    ' The length goes above the run and the DN below it, readable whichever way the run was drawn; the current
     ' layer, locked and off before, is usable after.
     <TestCase("1000,0", "3456,0")>
     <TestCase("3456,0", "1000,0")>
@@ -92,7 +92,7 @@ Public Class PluginTests
         Assert.That(sloj.IsLocked OrElse sloj.IsOff, [Is].False)
     End Sub
 
-    ' P5: the table lists placed connectors by code and count, and tagged pipes by their length in metres.
+    ' The table lists placed connectors by code and count, and tagged pipes by their length in metres.
     <Test>
     Public Sub SpecifikacijaListsConnectorCountsAndPipeLengths()
         MYPALLETEWD.RadioButton4.Checked = True
@@ -129,7 +129,7 @@ Public Class PluginTests
         Assert.That(Run(MYPALLETEWD.Button3, "0,-1000"), Does.Not.Contain("layer="))
     End Sub
 
-    ' P6: while the tooltip is on, a typed point over a placed connector shows its data; once off, nothing.
+    ' While the tooltip is on, a typed point over a placed connector shows its data; once off, nothing.
     <Test>
     Public Sub OpisShowsConnectorDataOnlyWhileOn()
         Choose(MYPALLETEWD.RadioButton6, "DN50")
